@@ -43,4 +43,13 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.AddressKit_Unlock.My.MySettings
+            Get
+                Return Global.AddressKit_Unlock.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
