@@ -6,19 +6,28 @@
 ''' </summary>
 Friend Module Ui
 
+    Private WithEvents answering As Timer
+    Private pending As Queue(Of Action(Of Form))
+    Private seen As HashSet(Of Form)
+
     Sub Answer(ParamArray handlers As Action(Of Form)())
-        Dim pending As New Queue(Of Action(Of Form))(handlers)
-        Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                Dim opened = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso Not seen.Contains(f))
-                If opened Is Nothing Then Return
-                seen.Add(opened)
-                If pending.Count = 1 Then timer.Dispose()
-                pending.Dequeue()(opened)
-            End Sub
-        timer.Start()
+        answering?.Dispose()
+        pending = New Queue(Of Action(Of Form))(handlers)
+        seen = New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        answering = New Timer With {.Interval = 50}
+        answering.Start()
+    End Sub
+
+    Private Sub answering_Tick(sender As Object, e As EventArgs) Handles answering.Tick
+        Dim opened = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso Not seen.Contains(f))
+        If opened Is Nothing Then Return
+        seen.Add(opened)
+        If pending.Count > 0 Then
+            pending.Dequeue()(opened)
+        ElseIf opened.Modal Then
+            ' A dialog that the test did not expect is closed, so that the test fails on what it finds instead of waiting.
+            opened.Close()
+        End If
     End Sub
 
     Function Find(Of T As Control)(form As Form, name As String) As T

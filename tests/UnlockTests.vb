@@ -1,0 +1,77 @@
+Imports AddressKit_Unlock
+
+Public Class UnlockTests
+
+    Private Shared Function Listed(form As frmUnlock) As String()
+        Dim list = Ui.Find(Of ListBox)(form, "lboUsers")
+        Return list.Items.Cast(Of Object)().Select(Function(item) list.GetItemText(item)).ToArray()
+    End Function
+
+    Private Shared Sub Browse(form As frmUnlock, file As String, ParamArray thenAnswer As Action(Of Form)())
+        Ui.Answer({Ui.Choose(file)}.Concat(thenAnswer).ToArray())
+        Ui.Click(form, "cmdBrowse")
+    End Sub
+
+    <Fact>
+    Public Sub BrowsingListsTheOpenSessionsAndEnablesEntsperren()
+        Dim file = TestDatabase.Make({"Anna Berger", "Clara Vogt"}, {"Bernd Keller"})
+        Using form As New frmUnlock
+            form.Show()
+            Browse(form, file)
+
+            Assert.Equal(file, Ui.Find(Of TextBox)(form, "tboDatabase").Text)
+            Assert.Equal({"Anna Berger", "Clara Vogt"}, Listed(form))
+            Assert.True(Ui.Find(Of Button)(form, "btnUnlock").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseWithNoOpenSessionEmptiesTheListAfterOneWithSessions()
+        Using form As New frmUnlock
+            form.Show()
+            Browse(form, TestDatabase.Make({"Anna Berger"}, {}))
+            Browse(form, TestDatabase.Make({}, {"Bernd Keller"}))
+
+            Assert.Empty(Listed(form))
+            Assert.False(Ui.Find(Of Button)(form, "btnUnlock").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EntsperrenDeletesTheLockFileStampsTheOpenSessionsAndCountsThem()
+        Dim file = TestDatabase.Make({"Anna Berger", "Clara Vogt"}, {"Bernd Keller"})
+        Dim lockFile = Path.ChangeExtension(file, ".laccdb")
+        IO.File.WriteAllText(lockFile, "")
+        Dim messages As New List(Of String)
+        Using form As New frmUnlock
+            form.Show()
+            Browse(form, file)
+            Ui.Answer(Ui.Read(messages))
+            Ui.Click(form, "btnUnlock")
+
+            Assert.Equal({"Anzahl entsperrter Benutzer: 2"}, messages)
+            Assert.True(form.IsDisposed)
+        End Using
+        Assert.False(IO.File.Exists(lockFile))
+        Dim logouts = TestDatabase.Logouts(file)
+        Assert.NotNull(logouts("Anna Berger"))
+        Assert.NotNull(logouts("Clara Vogt"))
+        Assert.Equal(TestDatabase.EarlierLogout, logouts("Bernd Keller"))
+    End Sub
+
+    <Fact>
+    Public Sub FileThatIsNoDatabaseShowsTheConnectionErrorAndListsNothing()
+        Dim file = TestDatabase.Make({}, {})
+        IO.File.WriteAllText(file, "no database")
+        Dim messages As New List(Of String)
+        Using form As New frmUnlock
+            form.Show()
+            Browse(form, file, Ui.Read(messages))
+
+            Assert.StartsWith("Fehler beim Aufbau der Verbindung zur Datenbank: ", messages.Single())
+            Assert.Empty(Listed(form))
+            Assert.False(Ui.Find(Of Button)(form, "btnUnlock").Enabled)
+        End Using
+    End Sub
+
+End Class
