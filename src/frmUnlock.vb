@@ -76,7 +76,7 @@ Public Class frmUnlock
                     If lisErrMessage.Length > 0 Then
                         lisErrMessage += Environment.NewLine
                     End If
-                    lisErrMessage = "- die AddressKit-Datenbank nicht existiert"
+                    lisErrMessage += "- die AddressKit-Datenbank nicht existiert"
                 End If
 
                 ' Example: "D:\Daten\AddressKit1_db.accdb" gives "D:\Daten\AddressKit1_db.laccdb".
@@ -88,7 +88,7 @@ Public Class frmUnlock
                         If lisErrMessage.Length > 0 Then
                             lisErrMessage += Environment.NewLine
                         End If
-                        lisErrMessage = "- noch Benutzer die Datenbank geöffnet haben"
+                        lisErrMessage += "- noch Benutzer die Datenbank geöffnet haben"
                     End If
                 End If
             End If

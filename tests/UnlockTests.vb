@@ -60,6 +60,31 @@ Public Class UnlockTests
     End Sub
 
     <Fact>
+    Public Sub RefusalNamesEveryReasonThatHolds()
+        Dim file = TestDatabase.Make({"Anna Berger"}, {})
+        Dim lockFile = Path.ChangeExtension(file, ".laccdb")
+        Dim messages As New List(Of String)
+        Using form As New frmUnlock
+            form.Show()
+            Browse(form, file)
+            IO.File.Delete(file)
+            IO.File.WriteAllText(lockFile, "")
+            ' As root, only an immutable lock file resists deletion, as one that Access holds open does.
+            Process.Start("chattr", "+i " & lockFile).WaitForExit()
+            Try
+                Ui.Answer(Ui.Read(messages))
+                Ui.Click(form, "btnUnlock")
+            Finally
+                Process.Start("chattr", "-i " & lockFile).WaitForExit()
+            End Try
+
+            Assert.EndsWith(Environment.NewLine & "- die AddressKit-Datenbank nicht existiert" &
+                            Environment.NewLine & "- noch Benutzer die Datenbank geöffnet haben", messages.Single())
+            Assert.False(form.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FileThatIsNoDatabaseShowsTheConnectionErrorAndListsNothing()
         Dim file = TestDatabase.Make({}, {})
         IO.File.WriteAllText(file, "no database")
