@@ -46,7 +46,7 @@ Friend Module Ui
                End Sub
     End Function
 
-    ''' <summary>Reads the shown message box's text into the given cell and presses its button.</summary>
+    ''' <summary>Adds the shown message box's text to the list and presses its button.</summary>
     Function Read(text As List(Of String)) As Action(Of Form)
         Return Sub(box)
                    ' Mono's message box draws its text itself: it keeps it in this field.
