@@ -215,7 +215,7 @@ Public Class frmUnlock
     End Sub
 
     Private Function GetLockFilename(ByVal Filename As String) As String
-        Return Filename.Replace(".accdb", ".laccdb")
+        Return Path.ChangeExtension(Filename, ".laccdb")
     End Function
 
     Private Function DeleteLockFile(ByVal Filename As String) As Boolean

@@ -7,10 +7,10 @@ Friend Module TestDatabase
     Public Const EarlierLogout = "2026-11-30 17:45:00"
 
     ''' <summary>Sessions in openSessions are still logged in; those in closedSessions logged out at EarlierLogout.</summary>
-    Function Make(openSessions As String(), closedSessions As String()) As String
+    Function Make(openSessions As String(), closedSessions As String(), Optional extension As String = ".accdb") As String
         Dim folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
-        Dim file = Path.Combine(folder, "AddressKit1_db.accdb")
+        Dim file = Path.Combine(folder, "AddressKit1_db" & extension)
         Using connection As New SqliteConnection("Data Source=" & file)
             connection.Open()
             Using command As New SqliteCommand("CREATE TABLE TBenutzer (BenNr INTEGER PRIMARY KEY, BenName TEXT, BenLetzterLogout DATETIME)", connection)

@@ -37,9 +37,11 @@ Public Class UnlockTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub EntsperrenDeletesTheLockFileStampsTheOpenSessionsAndCountsThem()
-        Dim file = TestDatabase.Make({"Anna Berger", "Clara Vogt"}, {"Bernd Keller"})
+    <Theory>
+    <InlineData(".accdb")>
+    <InlineData(".ACCDB")>
+    Public Sub EntsperrenDeletesTheLockFileStampsTheOpenSessionsAndCountsThem(extension As String)
+        Dim file = TestDatabase.Make({"Anna Berger", "Clara Vogt"}, {"Bernd Keller"}, extension)
         Dim lockFile = Path.ChangeExtension(file, ".laccdb")
         IO.File.WriteAllText(lockFile, "")
         Dim messages As New List(Of String)
