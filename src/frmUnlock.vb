@@ -236,12 +236,12 @@ Public Class frmUnlock
         Dim lisCommand As OleDbCommand
         Dim lisConnection As OleDbConnection
         Dim lisConnectionstring As String
-        Dim lisIsSuccess As Integer
+        Dim lisUnlocked As Integer
 
         lisConnectionstring = mcConnectionStringAccess & Filename
         ' Stays 0 if opening or executing fails, so the caller cannot tell an error from "nothing
         ' to unlock".
-        lisIsSuccess = 0
+        lisUnlocked = 0
 
         lisConnection = New OleDbConnection(lisConnectionstring)
         Try
@@ -256,7 +256,7 @@ Public Class frmUnlock
                     .CommandText = "UPDATE TBenutzer SET BenLetzterLogout=NOW WHERE BenLetzterLogout IS NULL"
                     ' The affected-row count is the number of sessions unlocked, which is shown to
                     ' the user.
-                    lisIsSuccess = .ExecuteNonQuery
+                    lisUnlocked = .ExecuteNonQuery
                 End With
             Catch OleException As OleDbException
                 MessageBox.Show("Fehler beim Aktualisieren der Datenbank: " _
@@ -291,7 +291,7 @@ Public Class frmUnlock
             lisConnection.Dispose()
         End Try
 
-        Return lisIsSuccess
+        Return lisUnlocked
     End Function
 
 End Class
